@@ -24,6 +24,7 @@ Partial Class Form1
     Private Sub InitializeComponent()
         Me.lstFiles = New System.Windows.Forms.ListView()
         Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.btnMerge = New System.Windows.Forms.Button()
         Me.SFD = New System.Windows.Forms.SaveFileDialog()
         Me.Label1 = New System.Windows.Forms.Label()
@@ -34,7 +35,7 @@ Partial Class Form1
         'lstFiles
         '
         Me.lstFiles.AllowDrop = True
-        Me.lstFiles.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1})
+        Me.lstFiles.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1, Me.ColumnHeader2})
         Me.lstFiles.FullRowSelect = True
         Me.lstFiles.GridLines = True
         Me.lstFiles.Location = New System.Drawing.Point(8, 12)
@@ -48,6 +49,11 @@ Partial Class Form1
         '
         Me.ColumnHeader1.Text = "Nome File"
         Me.ColumnHeader1.Width = 360
+        '
+        'ColumnHeader2
+        '
+        Me.ColumnHeader2.Text = "Dimensione"
+        Me.ColumnHeader2.Width = 112
         '
         'btnMerge
         '
@@ -119,6 +125,7 @@ Partial Class Form1
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents btnClear As System.Windows.Forms.Button
     Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
     Friend WithEvents CkApri As System.Windows.Forms.CheckBox
 
 End Class
