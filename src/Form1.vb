@@ -317,11 +317,10 @@ Public Class Form1
         ' "somma" is the Italian name of SUM, so the formula works only in Italian Excel.
         ouT_file.WriteLine("% Iva" & sep & "Imponibile" & sep & "Iva " & sep & "Totale Imponibile" & sep & "=somma(e8:e" & rigaInizio & ")" & sep & "")
 
-        For xx = 0 To 2
+        For xx = 0 To arrRiep.GetUpperBound(0)
             If xx = 0 Then
                 ' Row 0 is written unconditionally. Without any DatiRiepilogo block, Replace on
-                ' Nothing throws, and the caller shows the error and stops the batch. Rows above 2
-                ' are never written.
+                ' Nothing throws, and the caller shows the error and stops the batch.
                 ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Iva" & sep & totIva & sep & "")
             End If
             If xx = 1 And Not IsNothing(arrRiep(xx, 0)) Then
