@@ -140,199 +140,204 @@ Public Class Form1
 
         Dim intb As Object = 0
 
-        Do
-            intb += 1
+        Try
+            Do
+                intb += 1
 
-            If intb = 134 Then
-                intb = intb
-            End If
-
-            sr1 = sr.ReadLine()
-            'file finito, esci loop 
-            If IsNothing(sr1) Then
-                Exit Do
-            End If
-
-
-            If sr1.Contains("CodiceFiscale") Then
-                If codfis = "" Then
-                    codfis = sr1.Replace("<CodiceFiscale>", "").Replace("</CodiceFiscale>", "")
-                Else
-                    codfis2 = sr1.Replace("<CodiceFiscale>", "").Replace("</CodiceFiscale>", "")
-                End If
-            End If
-
-
-            'Nuova fattura: intestazione 
-            If sr1.Contains("<Data>") Then
-                data = sr1.Replace("<Data>", "").Replace("</Data>", "")
-                sr1 = sr.ReadLine() 'Leggo il numero della fattura 
-                numero = sr1.Replace("<Numero>", "").Replace("</Numero>", "")
-                sr1 = sr.ReadLine() 'Leggo il prezzo tot 
-                imponibileTotale = sr1.Replace("<ImportoTotaleDocumento>", "").Replace("</ImportoTotaleDocumento>", "")
-                ouT_file.WriteLine("")
-                ouT_file.WriteLine("Fattura n. " & numero & sep & " del " & data)
-                ouT_file.WriteLine("")
-                ouT_file.WriteLine("Descrizione" & sep & "Quantita'" & sep & "UM" & sep & "Prezzo" & sep & "Imponibile" & sep & "Aliquota")
-            End If
-
-            'prendere dati cedente 
-            If sr1.Contains("<CedentePrestatore>") Then
-                presatatore = True
-            End If
-            If sr1.Contains("</CedentePrestatore>") Then
-                presatatore = False
-            End If
-
-            If sr1.Contains("<CessionarioCommittente>") Then
-                cesCom = True
-            End If
-            If sr1.Contains("</CessionarioCommittente>") Then
-                cesCom = False
-            End If
-
-
-            If presatatore Then
-                If sr1.Contains("Denominazione") Then
-                    testata = Trim(sr1.Replace("<Denominazione>", "").Replace("</Denominazione>", ""))
-                End If
-                If sr1.Contains("Indirizzo") Then
-                    ind = Trim(sr1.Replace("<Indirizzo>", "").Replace("</Indirizzo>", ""))
-                End If
-                If sr1.Contains("NumeroCivico") Then
-                    civi = Trim(sr1.Replace("<NumeroCivico>", "").Replace("</NumeroCivico>", ""))
-                End If
-                If sr1.Contains("CAP") Then
-                    cap = Trim(sr1.Replace("<CAP>", "").Replace("</CAP>", ""))
-                End If
-                If sr1.Contains("Comune") Then
-                    scit = Trim(sr1.Replace("<Comune>", "").Replace("</Comune>", ""))
-                End If
-                If sr1.Contains("Provincia") Then
-                    prv = Trim(sr1.Replace("<Provincia>", "").Replace("</Provincia>", ""))
-                End If
-            End If
-
-
-            If cesCom Then
-                If sr1.Contains("Denominazione") Then
-                    testata2 = Trim(sr1.Replace("<Denominazione>", "").Replace("</Denominazione>", ""))
-                End If
-                If sr1.Contains("Indirizzo") Then
-                    ind2 = Trim(sr1.Replace("<Indirizzo>", "").Replace("</Indirizzo>", ""))
-                End If
-                If sr1.Contains("NumeroCivico") Then
-                    civi2 = Trim(sr1.Replace("<NumeroCivico>", "").Replace("</NumeroCivico>", ""))
-                End If
-                If sr1.Contains("CAP") Then
-                    cap2 = Trim(sr1.Replace("<CAP>", "").Replace("</CAP>", ""))
-                End If
-                If sr1.Contains("Comune") Then
-                    scit2 = Trim(sr1.Replace("<Comune>", "").Replace("</Comune>", ""))
-                End If
-                If sr1.Contains("Provincia") Then
-                    prv2 = Trim(sr1.Replace("<Provincia>", "").Replace("</Provincia>", ""))
-                End If
-            End If
-
-
-            ' The address block is written once, when the customer's Provincia arrives. Supplier
-            ' fields must already be read by then. Clearing prv2 stops it repeating, and with no
-            ' customer Provincia it is never written.
-            If Not prv2 = "" Then
-                ouT_file.WriteLine(Trim(testata) & sep & sep & sep & Trim(testata2))
-                ouT_file.WriteLine(ind & " " & civi & sep & sep & sep & ind2 & " " & civi2)
-                ouT_file.WriteLine(cap & " " & scit & " " & prv & sep & sep & sep & cap2 & " " & scit2 & " " & prv2)
-                prv2 = ""
-            End If
-
-
-            'prendio inizio del array 
-            If sr1.Contains("DatiBeniServizi") Then
-                'inizia array
-                beni = True
-            End If
-            'prendio fine del array 
-            If sr1.Contains("/DatiBeniServizi") Then
-                beni = False
-            End If
-
-            'mentre sono nell ararry 
-            If beni Then
-                'è una descrizione 
-                If sr1.Contains("Descrizione") Then
-                    Str2 = sr1.Replace("<Descrizione>", "").Replace("</Descrizione>", "")
-                End If
-                'è la quantita
-                If sr1.Contains("Quantita") Then
-                    quantita = sr1.Replace("<Quantita>", "").Replace("</Quantita>", "")
-                End If
-                'unita misura 
-                If sr1.Contains("UnitaMisura") Then
-                    um = sr1.Replace("<UnitaMisura>", "").Replace("</UnitaMisura>", "")
-                End If
-                'è il singolo prezzo
-                If sr1.Contains("PrezzoUnitario") Then
-                    prezzo = sr1.Replace("<PrezzoUnitario>", "").Replace("</PrezzoUnitario>", "")
-                End If
-                'è l'imponibile 
-                If sr1.Contains("PrezzoTotale") Then
-                    imponibile = sr1.Replace("<PrezzoTotale>", "").Replace("</PrezzoTotale>", "")
-                End If
-                'è l'aliquota
-                If sr1.Contains("AliquotaIVA") Then
-                    iva = sr1.Replace("<AliquotaIVA>", "").Replace("</AliquotaIVA>", "")
+                If intb = 134 Then
+                    intb = intb
                 End If
 
-                'stampare riga 
-                If Not iva = "" Then
-                    ' Dots become commas, the Italian decimal separator Excel expects.
-                    ouT_file.WriteLine(Str2 & sep & quantita.Replace(".", ",") & sep & um & sep & prezzo.Replace(".", ",") & sep & imponibile.Replace(".", ",") & sep & iva.Replace(".", ","))
-                    rigaInizio += 1
-                    iva = ""
-                End If
-            End If
-
-            ' Reads the three summary values directly so this AliquotaIVA never reaches the
-            ' line-item check. arrRiep has rows 0 to 4, so a sixth summary block throws.
-            If sr1.Contains("<DatiRiepilogo>") Then
                 sr1 = sr.ReadLine()
-                arrRiep(cntRiep, 0) = sr1.Replace("<AliquotaIVA>", "").Replace("</AliquotaIVA>", "")
-                sr1 = sr.ReadLine()
-                arrRiep(cntRiep, 1) = sr1.Replace("<ImponibileImporto>", "").Replace("</ImponibileImporto>", "")
-                sr1 = sr.ReadLine()
-                arrRiep(cntRiep, 2) = sr1.Replace("<Imposta>", "").Replace("</Imposta>", "")
-                ' Val always reads a dot as the decimal point, so this runs before any comma
-                ' replacement.
-                totIva += Val(arrRiep(cntRiep, 2))
-                cntRiep += 1
-
-            End If
-
-        Loop While Not sr1 Is Nothing
+                'file finito, esci loop 
+                If IsNothing(sr1) Then
+                    Exit Do
+                End If
 
 
-        ouT_file.WriteLine("")
-        ouT_file.WriteLine("Riepilogo")
-        ' "somma" is the Italian name of SUM, so the formula works only in Italian Excel.
-        ouT_file.WriteLine("% Iva" & sep & "Imponibile" & sep & "Iva " & sep & "Totale Imponibile" & sep & "=somma(e8:e" & rigaInizio & ")" & sep & "")
+                If sr1.Contains("CodiceFiscale") Then
+                    If codfis = "" Then
+                        codfis = sr1.Replace("<CodiceFiscale>", "").Replace("</CodiceFiscale>", "")
+                    Else
+                        codfis2 = sr1.Replace("<CodiceFiscale>", "").Replace("</CodiceFiscale>", "")
+                    End If
+                End If
 
-        For xx = 0 To arrRiep.GetUpperBound(0)
-            If xx = 0 Then
-                ' Row 0 is written unconditionally. Without any DatiRiepilogo block, Replace on
-                ' Nothing throws, and the caller shows the error and stops the batch.
-                ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Iva" & sep & totIva & sep & "")
-            End If
-            If xx = 1 And Not IsNothing(arrRiep(xx, 0)) Then
-                ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Documento" & sep & imponibileTotale.Replace(".", ",") & sep & "")
-            End If
-            If xx > 1 Then
-                If Val(arrRiep(xx, 0)) > 0 Then ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "" & sep & "" & sep & "")
-            End If
-        Next
 
-        sr.Close()
-        ouT_file.Close()
+                'Nuova fattura: intestazione 
+                If sr1.Contains("<Data>") Then
+                    data = sr1.Replace("<Data>", "").Replace("</Data>", "")
+                    sr1 = sr.ReadLine() 'Leggo il numero della fattura 
+                    numero = sr1.Replace("<Numero>", "").Replace("</Numero>", "")
+                    sr1 = sr.ReadLine() 'Leggo il prezzo tot 
+                    imponibileTotale = sr1.Replace("<ImportoTotaleDocumento>", "").Replace("</ImportoTotaleDocumento>", "")
+                    ouT_file.WriteLine("")
+                    ouT_file.WriteLine("Fattura n. " & numero & sep & " del " & data)
+                    ouT_file.WriteLine("")
+                    ouT_file.WriteLine("Descrizione" & sep & "Quantita'" & sep & "UM" & sep & "Prezzo" & sep & "Imponibile" & sep & "Aliquota")
+                End If
+
+                'prendere dati cedente 
+                If sr1.Contains("<CedentePrestatore>") Then
+                    presatatore = True
+                End If
+                If sr1.Contains("</CedentePrestatore>") Then
+                    presatatore = False
+                End If
+
+                If sr1.Contains("<CessionarioCommittente>") Then
+                    cesCom = True
+                End If
+                If sr1.Contains("</CessionarioCommittente>") Then
+                    cesCom = False
+                End If
+
+
+                If presatatore Then
+                    If sr1.Contains("Denominazione") Then
+                        testata = Trim(sr1.Replace("<Denominazione>", "").Replace("</Denominazione>", ""))
+                    End If
+                    If sr1.Contains("Indirizzo") Then
+                        ind = Trim(sr1.Replace("<Indirizzo>", "").Replace("</Indirizzo>", ""))
+                    End If
+                    If sr1.Contains("NumeroCivico") Then
+                        civi = Trim(sr1.Replace("<NumeroCivico>", "").Replace("</NumeroCivico>", ""))
+                    End If
+                    If sr1.Contains("CAP") Then
+                        cap = Trim(sr1.Replace("<CAP>", "").Replace("</CAP>", ""))
+                    End If
+                    If sr1.Contains("Comune") Then
+                        scit = Trim(sr1.Replace("<Comune>", "").Replace("</Comune>", ""))
+                    End If
+                    If sr1.Contains("Provincia") Then
+                        prv = Trim(sr1.Replace("<Provincia>", "").Replace("</Provincia>", ""))
+                    End If
+                End If
+
+
+                If cesCom Then
+                    If sr1.Contains("Denominazione") Then
+                        testata2 = Trim(sr1.Replace("<Denominazione>", "").Replace("</Denominazione>", ""))
+                    End If
+                    If sr1.Contains("Indirizzo") Then
+                        ind2 = Trim(sr1.Replace("<Indirizzo>", "").Replace("</Indirizzo>", ""))
+                    End If
+                    If sr1.Contains("NumeroCivico") Then
+                        civi2 = Trim(sr1.Replace("<NumeroCivico>", "").Replace("</NumeroCivico>", ""))
+                    End If
+                    If sr1.Contains("CAP") Then
+                        cap2 = Trim(sr1.Replace("<CAP>", "").Replace("</CAP>", ""))
+                    End If
+                    If sr1.Contains("Comune") Then
+                        scit2 = Trim(sr1.Replace("<Comune>", "").Replace("</Comune>", ""))
+                    End If
+                    If sr1.Contains("Provincia") Then
+                        prv2 = Trim(sr1.Replace("<Provincia>", "").Replace("</Provincia>", ""))
+                    End If
+                End If
+
+
+                ' The address block is written once, when the customer's Provincia arrives. Supplier
+                ' fields must already be read by then. Clearing prv2 stops it repeating, and with no
+                ' customer Provincia it is never written.
+                If Not prv2 = "" Then
+                    ouT_file.WriteLine(Trim(testata) & sep & sep & sep & Trim(testata2))
+                    ouT_file.WriteLine(ind & " " & civi & sep & sep & sep & ind2 & " " & civi2)
+                    ouT_file.WriteLine(cap & " " & scit & " " & prv & sep & sep & sep & cap2 & " " & scit2 & " " & prv2)
+                    prv2 = ""
+                End If
+
+
+                'prendio inizio del array 
+                If sr1.Contains("DatiBeniServizi") Then
+                    'inizia array
+                    beni = True
+                End If
+                'prendio fine del array 
+                If sr1.Contains("/DatiBeniServizi") Then
+                    beni = False
+                End If
+
+                'mentre sono nell ararry 
+                If beni Then
+                    'è una descrizione 
+                    If sr1.Contains("Descrizione") Then
+                        Str2 = sr1.Replace("<Descrizione>", "").Replace("</Descrizione>", "")
+                    End If
+                    'è la quantita
+                    If sr1.Contains("Quantita") Then
+                        quantita = sr1.Replace("<Quantita>", "").Replace("</Quantita>", "")
+                    End If
+                    'unita misura 
+                    If sr1.Contains("UnitaMisura") Then
+                        um = sr1.Replace("<UnitaMisura>", "").Replace("</UnitaMisura>", "")
+                    End If
+                    'è il singolo prezzo
+                    If sr1.Contains("PrezzoUnitario") Then
+                        prezzo = sr1.Replace("<PrezzoUnitario>", "").Replace("</PrezzoUnitario>", "")
+                    End If
+                    'è l'imponibile 
+                    If sr1.Contains("PrezzoTotale") Then
+                        imponibile = sr1.Replace("<PrezzoTotale>", "").Replace("</PrezzoTotale>", "")
+                    End If
+                    'è l'aliquota
+                    If sr1.Contains("AliquotaIVA") Then
+                        iva = sr1.Replace("<AliquotaIVA>", "").Replace("</AliquotaIVA>", "")
+                    End If
+
+                    'stampare riga 
+                    If Not iva = "" Then
+                        ' Dots become commas, the Italian decimal separator Excel expects.
+                        ouT_file.WriteLine(Str2 & sep & quantita.Replace(".", ",") & sep & um & sep & prezzo.Replace(".", ",") & sep & imponibile.Replace(".", ",") & sep & iva.Replace(".", ","))
+                        rigaInizio += 1
+                        iva = ""
+                        quantita = ""
+                        um = ""
+                    End If
+                End If
+
+                ' Reads the three summary values directly so this AliquotaIVA never reaches the
+                ' line-item check. arrRiep has rows 0 to 4, so a sixth summary block throws.
+                If sr1.Contains("<DatiRiepilogo>") Then
+                    sr1 = sr.ReadLine()
+                    arrRiep(cntRiep, 0) = sr1.Replace("<AliquotaIVA>", "").Replace("</AliquotaIVA>", "")
+                    sr1 = sr.ReadLine()
+                    arrRiep(cntRiep, 1) = sr1.Replace("<ImponibileImporto>", "").Replace("</ImponibileImporto>", "")
+                    sr1 = sr.ReadLine()
+                    arrRiep(cntRiep, 2) = sr1.Replace("<Imposta>", "").Replace("</Imposta>", "")
+                    ' Val always reads a dot as the decimal point, so this runs before any comma
+                    ' replacement.
+                    totIva += Val(arrRiep(cntRiep, 2))
+                    cntRiep += 1
+
+                End If
+
+            Loop While Not sr1 Is Nothing
+
+
+            ouT_file.WriteLine("")
+            ouT_file.WriteLine("Riepilogo")
+            ' "somma" is the Italian name of SUM, so the formula works only in Italian Excel.
+            ouT_file.WriteLine("% Iva" & sep & "Imponibile" & sep & "Iva " & sep & "Totale Imponibile" & sep & "=somma(e8:e" & rigaInizio & ")" & sep & "")
+
+            For xx = 0 To arrRiep.GetUpperBound(0)
+                If xx = 0 Then
+                    ' Row 0 is written unconditionally. Without any DatiRiepilogo block, Replace on
+                    ' Nothing throws, and the caller shows the error and stops the batch.
+                    ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Iva" & sep & totIva & sep & "")
+                End If
+                If xx = 1 And Not IsNothing(arrRiep(xx, 0)) Then
+                    ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Documento" & sep & imponibileTotale.Replace(".", ",") & sep & "")
+                End If
+                If xx > 1 Then
+                    If Not IsNothing(arrRiep(xx, 0)) Then ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "" & sep & "" & sep & "")
+                End If
+            Next
+
+        Finally
+            sr.Close()
+            ouT_file.Close()
+        End Try
         ' Opens the file through the program Windows associates with .xls.
         If CkApri.Checked Then Process.Start(Path.ChangeExtension(fileXml, "xls")) 'Apro il file excel 
 

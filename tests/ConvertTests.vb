@@ -73,6 +73,17 @@ Public Class ConvertTests
     End Sub
 
     <Fact>
+    Public Sub AnItemWithoutQuantityOrUnitLeavesThoseCellsEmpty()
+        Dim xml = Invoice("a.xml", 1, 22, 10)
+        File.WriteAllText(xml, File.ReadAllText(xml).Replace("Articolo 10</Descrizione>" & vbCrLf & "<Quantita>1.00</Quantita>" & vbCrLf & "<UnitaMisura>PZ</UnitaMisura>", "Articolo 10</Descrizione>"))
+        Drop(xml)
+
+        Genera()
+
+        Assert.Equal("Articolo 10" & vbTab & vbTab & vbTab & "10,00" & vbTab & "10,00" & vbTab & "10,00", Sheet(xml)(8))
+    End Sub
+
+    <Fact>
     Public Sub GeneraWithAnEmptyListOnlyWarns()
         Dim boxes = Genera()
 
