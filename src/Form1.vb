@@ -60,16 +60,16 @@ Public Class Form1
             Exit Sub
         End If
 
-        Dim collpath As New ListViewItem
+        Dim item As New ListViewItem
 
         'convertire file 
-        For Each collpath In lstFiles.Items
+        For Each item In lstFiles.Items
             Try
                 ' Files removed from disk after being listed are skipped silently.
-                If System.IO.File.Exists(collpath.Text) Then
-                    Dim estensione As String
-                    estensione = My.Computer.FileSystem.GetFileInfo(collpath.Text).Name
-                    fGenera(collpath.Text, estensione)
+                If System.IO.File.Exists(item.Text) Then
+                    Dim nomeFile As String
+                    nomeFile = My.Computer.FileSystem.GetFileInfo(item.Text).Name
+                    fGenera(item.Text, nomeFile)
                 End If
 
             Catch ex As System.Exception
@@ -101,7 +101,7 @@ Public Class Form1
         Dim iva As String = ""
         Dim um As String = ""
 
-        Dim Str2 As String = ""
+        Dim descrizione As String = ""
         Dim numero As String
         Dim data As String
         Dim imponibileTotale As String
@@ -121,7 +121,7 @@ Public Class Form1
         Dim scit2 As String
         Dim prv2 As String
 
-        Dim presatatore As Boolean
+        Dim prestatore As Boolean
         Dim cesCom As Boolean
         Dim beni As Boolean
 
@@ -179,10 +179,10 @@ Public Class Form1
 
                 'prendere dati cedente 
                 If sr1.Contains("<CedentePrestatore>") Then
-                    presatatore = True
+                    prestatore = True
                 End If
                 If sr1.Contains("</CedentePrestatore>") Then
-                    presatatore = False
+                    prestatore = False
                 End If
 
                 If sr1.Contains("<CessionarioCommittente>") Then
@@ -193,7 +193,7 @@ Public Class Form1
                 End If
 
 
-                If presatatore Then
+                If prestatore Then
                     If sr1.Contains("Denominazione") Then
                         testata = Trim(sr1.Replace("<Denominazione>", "").Replace("</Denominazione>", ""))
                     End If
@@ -262,7 +262,7 @@ Public Class Form1
                 If beni Then
                     'è una descrizione 
                     If sr1.Contains("Descrizione") Then
-                        Str2 = sr1.Replace("<Descrizione>", "").Replace("</Descrizione>", "")
+                        descrizione = sr1.Replace("<Descrizione>", "").Replace("</Descrizione>", "")
                     End If
                     'è la quantita
                     If sr1.Contains("Quantita") Then
@@ -288,7 +288,7 @@ Public Class Form1
                     'stampare riga 
                     If Not iva = "" Then
                         ' Dots become commas, the Italian decimal separator Excel expects.
-                        ouT_file.WriteLine(Str2 & sep & quantita.Replace(".", ",") & sep & um & sep & prezzo.Replace(".", ",") & sep & imponibile.Replace(".", ",") & sep & iva.Replace(".", ","))
+                        ouT_file.WriteLine(descrizione & sep & quantita.Replace(".", ",") & sep & um & sep & prezzo.Replace(".", ",") & sep & imponibile.Replace(".", ",") & sep & iva.Replace(".", ","))
                         rigaInizio += 1
                         iva = ""
                         quantita = ""
