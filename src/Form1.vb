@@ -54,13 +54,12 @@ Public Class Form1
     End Sub
 
     Private Sub btnMerge_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMerge.Click
-        Dim intCMP As Integer = lstFiles.Items.Count
-        If intCMP <= 0 Then
+        If lstFiles.Items.Count <= 0 Then
             MsgBox("Attenzione!! Devi selezionare dei file xml.")
             Exit Sub
         End If
 
-        Dim item As New ListViewItem
+        Dim item As ListViewItem
 
         'convertire file 
         For Each item In lstFiles.Items
