@@ -126,7 +126,7 @@ Public Class Form1
 
         ' CreateText overwrites any existing file of that name. The text is tab-separated, and
         ' only the extension lets Excel open it.
-        Dim ouT_file As StreamWriter = File.CreateText(Path.ChangeExtension(fileXml, "xls"))
+        Dim outFile As StreamWriter = File.CreateText(Path.ChangeExtension(fileXml, "xls"))
         ' Counts sheet rows so the sum formula can find the last line item. The three address
         ' rows, a blank, the invoice title, a blank and the column header fill rows 1 to 7, so
         ' items start at row 8. With three items this ends at 10, giving =somma(e8:e10) over the
@@ -170,10 +170,10 @@ Public Class Form1
                     numero = sr1.Replace("<Numero>", "").Replace("</Numero>", "")
                     sr1 = sr.ReadLine() 'Leggo il prezzo tot 
                     imponibileTotale = sr1.Replace("<ImportoTotaleDocumento>", "").Replace("</ImportoTotaleDocumento>", "")
-                    ouT_file.WriteLine("")
-                    ouT_file.WriteLine("Fattura n. " & numero & sep & " del " & data)
-                    ouT_file.WriteLine("")
-                    ouT_file.WriteLine("Descrizione" & sep & "Quantita'" & sep & "UM" & sep & "Prezzo" & sep & "Imponibile" & sep & "Aliquota")
+                    outFile.WriteLine("")
+                    outFile.WriteLine("Fattura n. " & numero & sep & " del " & data)
+                    outFile.WriteLine("")
+                    outFile.WriteLine("Descrizione" & sep & "Quantita'" & sep & "UM" & sep & "Prezzo" & sep & "Imponibile" & sep & "Aliquota")
                 End If
 
                 'prendere dati cedente 
@@ -240,9 +240,9 @@ Public Class Form1
                 ' fields must already be read by then. Clearing prv2 stops it repeating, and with no
                 ' customer Provincia it is never written.
                 If Not prv2 = "" Then
-                    ouT_file.WriteLine(Trim(testata) & sep & sep & sep & Trim(testata2))
-                    ouT_file.WriteLine(ind & " " & civi & sep & sep & sep & ind2 & " " & civi2)
-                    ouT_file.WriteLine(cap & " " & scit & " " & prv & sep & sep & sep & cap2 & " " & scit2 & " " & prv2)
+                    outFile.WriteLine(Trim(testata) & sep & sep & sep & Trim(testata2))
+                    outFile.WriteLine(ind & " " & civi & sep & sep & sep & ind2 & " " & civi2)
+                    outFile.WriteLine(cap & " " & scit & " " & prv & sep & sep & sep & cap2 & " " & scit2 & " " & prv2)
                     prv2 = ""
                 End If
 
@@ -287,7 +287,7 @@ Public Class Form1
                     'stampare riga 
                     If Not iva = "" Then
                         ' Dots become commas, the Italian decimal separator Excel expects.
-                        ouT_file.WriteLine(descrizione & sep & quantita.Replace(".", ",") & sep & um & sep & prezzo.Replace(".", ",") & sep & imponibile.Replace(".", ",") & sep & iva.Replace(".", ","))
+                        outFile.WriteLine(descrizione & sep & quantita.Replace(".", ",") & sep & um & sep & prezzo.Replace(".", ",") & sep & imponibile.Replace(".", ",") & sep & iva.Replace(".", ","))
                         rigaInizio += 1
                         iva = ""
                         quantita = ""
@@ -314,28 +314,28 @@ Public Class Form1
             Loop While Not sr1 Is Nothing
 
 
-            ouT_file.WriteLine("")
-            ouT_file.WriteLine("Riepilogo")
+            outFile.WriteLine("")
+            outFile.WriteLine("Riepilogo")
             ' "somma" is the Italian name of SUM, so the formula works only in Italian Excel.
-            ouT_file.WriteLine("% Iva" & sep & "Imponibile" & sep & "Iva " & sep & "Totale Imponibile" & sep & "=somma(e8:e" & rigaInizio & ")" & sep & "")
+            outFile.WriteLine("% Iva" & sep & "Imponibile" & sep & "Iva " & sep & "Totale Imponibile" & sep & "=somma(e8:e" & rigaInizio & ")" & sep & "")
 
             For xx = 0 To arrRiep.GetUpperBound(0)
                 If xx = 0 Then
                     ' Row 0 is written unconditionally. Without any DatiRiepilogo block, Replace on
                     ' Nothing throws, and the caller shows the error and stops the batch.
-                    ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Iva" & sep & totIva & sep & "")
+                    outFile.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Iva" & sep & totIva & sep & "")
                 End If
                 If xx = 1 And Not IsNothing(arrRiep(xx, 0)) Then
-                    ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Documento" & sep & imponibileTotale.Replace(".", ",") & sep & "")
+                    outFile.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "Totale Documento" & sep & imponibileTotale.Replace(".", ",") & sep & "")
                 End If
                 If xx > 1 Then
-                    If Not IsNothing(arrRiep(xx, 0)) Then ouT_file.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "" & sep & "" & sep & "")
+                    If Not IsNothing(arrRiep(xx, 0)) Then outFile.WriteLine(arrRiep(xx, 0).Replace(".", ",") & sep & arrRiep(xx, 1).Replace(".", ",") & sep & arrRiep(xx, 2).Replace(".", ",") & sep & "" & sep & "" & sep & "")
                 End If
             Next
 
         Finally
             sr.Close()
-            ouT_file.Close()
+            outFile.Close()
         End Try
         ' Opens the file through the program Windows associates with .xls.
         If CkApri.Checked Then Process.Start(Path.ChangeExtension(fileXml, "xls")) 'Apro il file excel 
