@@ -131,7 +131,7 @@ Public Class Form1
         ' rows, a blank, the invoice title, a blank and the column header fill rows 1 to 7, so
         ' items start at row 8. With three items this ends at 10, giving =somma(e8:e10) over the
         ' Imponibile column.
-        Dim rigaInizio As Integer = 7
+        Dim ultimaRiga As Integer = 7
         Dim sep As String = vbTab
         Dim cntRiep As Integer = 0
         Dim arrRiep(4, 2)
@@ -288,7 +288,7 @@ Public Class Form1
                     If Not iva = "" Then
                         ' Dots become commas, the Italian decimal separator Excel expects.
                         outFile.WriteLine(descrizione & sep & quantita.Replace(".", ",") & sep & um & sep & prezzo.Replace(".", ",") & sep & imponibile.Replace(".", ",") & sep & iva.Replace(".", ","))
-                        rigaInizio += 1
+                        ultimaRiga += 1
                         iva = ""
                         quantita = ""
                         um = ""
@@ -317,7 +317,7 @@ Public Class Form1
             outFile.WriteLine("")
             outFile.WriteLine("Riepilogo")
             ' "somma" is the Italian name of SUM, so the formula works only in Italian Excel.
-            outFile.WriteLine("% Iva" & sep & "Imponibile" & sep & "Iva " & sep & "Totale Imponibile" & sep & "=somma(e8:e" & rigaInizio & ")" & sep & "")
+            outFile.WriteLine("% Iva" & sep & "Imponibile" & sep & "Iva " & sep & "Totale Imponibile" & sep & "=somma(e8:e" & ultimaRiga & ")" & sep & "")
 
             For xx = 0 To arrRiep.GetUpperBound(0)
                 If xx = 0 Then
